@@ -12,13 +12,15 @@ Public Class Form1
     Private Property vbCFDIB As Integer
     Public ScannedImages As Integer
     Public Delegate Sub ScannerCallback(ByVal DIBHandle As Integer)
+    Dim ScanCallback As New ScannerCallback(AddressOf MyCallback)
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim TIFH, BHnd, DummyLng, DC1 As Long
+        Dim TIFH, BHnd, DC1 As Long
         Dim PictBoxH1, PictBoxH2, hWndForm As Integer
 
-        PictBoxH1 = PictureBox1.CreateGraphics.GetHdc.ToInt32()
-        PictBoxH2 = PictureBox2.CreateGraphics.GetHdc.ToInt32()
+        Dim G1 As Graphics = PictureBox1.CreateGraphics, G2 As Graphics = PictureBox2.CreateGraphics
+        PictBoxH1 = G1.GetHdc.ToInt32()
+        PictBoxH2 = G2.GetHdc.ToInt32()
         hWndForm = Me.Handle.ToInt32()
 
         ' 8 is the Win32 CF_DIB clipboard format, so TIFH is offered as a device-independent
@@ -27,15 +29,16 @@ Public Class Form1
 
         TIFH = IO_LoadTIFImage(IOSession, ".\test.tif", 0)
 
-        DummyLng = IO_ShowImage(IOSession, TIFH, PictBoxH1, 0, 0)
+        IO_ShowImage(IOSession, TIFH, PictBoxH1, 0, 0)
 
         Dim W2, H2, Z2, ZB2, P2 As Long
-        DummyLng = IO_GetImageInfo(IOSession, TIFH, W2, H2, Z2, ZB2, P2)
+        IO_GetImageInfo(IOSession, TIFH, W2, H2, Z2, ZB2, P2)
         BHnd = IO_GetScaleToGrayImage(IOSession, TIFH, 25)
-        DummyLng = IO_ShowImage(IOSession, BHnd, PictBoxH2, 0, 0)
+        IO_ShowImage(IOSession, BHnd, PictBoxH2, 0, 0)
+        G1.ReleaseHdc() : G2.ReleaseHdc()
         ' Only the scaled copy is freed here, because TIFH is still needed by SetClipboardData
         ' below.
-        DummyLng = IO_FreeImage(IOSession, BHnd)
+        IO_FreeImage(IOSession, BHnd)
 
         ' A nonzero result means the clipboard is open. EmptyClipboard must come before
         ' SetClipboardData, and CloseClipboard releases it to other programs.
@@ -60,12 +63,11 @@ Public Class Form1
 
     Private Sub MyCallback(ByVal DIBHandle As Integer)
         ' Called from within the scanning methods, once for each page scanned
-        Dim retval As Long
         ScannedImages = ScannedImages + 1
         ' The counter is bumped before saving, so the first page becomes scan1.pdf. It is never
         ' reset after Form1_Load, so later scan runs keep numbering upward instead of overwriting
         ' earlier files.
-        retval = IO_SavePDFImage(IOSession, DIBHandle, ".\scan" & ScannedImages & ".pdf", 80)
+        IO_SavePDFImage(IOSession, DIBHandle, ".\scan" & ScannedImages & ".pdf", 80)
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -77,7 +79,7 @@ Public Class Form1
         hWndForm = Me.Handle.ToInt32()
         ' Register the callback before scanning, because IO_ScanImage hands each page to
         ' MyCallback.
-        IO_SetScannerCallback(IOSession, AddressOf MyCallback)
+        IO_SetScannerCallback(IOSession, ScanCallback)
         retval = IO_ScanImage(IOSession, hWndForm) ' displays ScannerUI and saves each image with calls to MyCallback
 
         MsgBox("Scanned ")
@@ -109,18 +111,16 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_closing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Dim retval As Long
-        retval = IO_Done(IOSession)
+        IO_Done(IOSession)
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Dim retval As Boolean
-        retval = IO_MakeSearchablePDF(IOSession, ".\\test.tif", ".\\test.xml", ".\\test.pdf", "Test")
+        IO_MakeSearchablePDF(IOSession, ".\\test.tif", ".\\test.xml", ".\\test.pdf", "Test")
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         ' This is the same callback, so TSP-driven pages continue the scanN.pdf numbering.
-        IO_SetScannerCallback(IOSession, AddressOf MyCallback)
+        IO_SetScannerCallback(IOSession, ScanCallback)
         IO_ScanImageTSPFile(IOSession, ".\\test.tsp")
         MsgBox("Images scanned as files .\scanXX.pdf")
     End Sub
