@@ -65,6 +65,35 @@ Friend Module Ui
         Return page
     End Function
 
+    ''' <summary>The first page's tags of a little-endian TIFF, each with its value (a rational's quotient).</summary>
+    Function TiffTags(file As String) As Dictionary(Of Integer, Integer)
+        Dim tags As New Dictionary(Of Integer, Integer)
+        Using r As New BinaryReader(IO.File.OpenRead(file))
+            r.BaseStream.Position = 4
+            r.BaseStream.Position = r.ReadInt32()
+            For i = 1 To r.ReadInt16()
+                Dim tag = r.ReadUInt16(), type = r.ReadInt16(), count = r.ReadInt32(), value = r.ReadInt32()
+                If type = 3 Then value = value And &HFFFF
+                If type = 5 Then
+                    Dim at = r.BaseStream.Position
+                    r.BaseStream.Position = value
+                    value = r.ReadInt32() \ r.ReadInt32()
+                    r.BaseStream.Position = at
+                End If
+                tags(tag) = value
+            Next
+        End Using
+        Return tags
+    End Function
+
+    ''' <summary>What a command prints.</summary>
+    Function Tool(name As String, arguments As String) As String
+        Using p = Process.Start(New ProcessStartInfo(name, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Tool = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Function
+
     ''' <summary>An uncompressed RGB TIFF with one page for each bitmap, at dpi.</summary>
     Sub SaveTiff(file As String, dpi As Integer, ParamArray pages As Bitmap())
         Using w As New BinaryWriter(IO.File.Create(file))
