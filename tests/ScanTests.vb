@@ -31,6 +31,16 @@ Public Class ScanTests
     End Sub
 
     <Fact>
+    Sub Button6WithoutAdfScansTheFirstSheetAtItsOwnSize()
+        NewFolder()
+        SheetsOf(Sheet(100, 50, Color.White), Sheet(100, 50, Color.Blue))
+        File.WriteAllText("test.tsp", "ADF=0" & vbCrLf)
+        Run({"Button6"})
+        Assert.Equal({True, False}, {File.Exists("scan1.pdf"), File.Exists("scan2.pdf")})
+        Assert.Contains("Page size:       72 x 36 pts", Tool("pdfinfo", "scan1.pdf"))
+    End Sub
+
+    <Fact>
     Sub Button2ThenButton4StillScans()
         NewFolder()
         SheetsOf(Sheet(100, 50, Color.White))
