@@ -7,12 +7,11 @@ Imports WindowsApplication1
 Friend Module Ui
 
     ''' <summary>A new empty folder becomes the current one, where Form1's .\ paths lead.</summary>
-    Function NewFolder() As String
+    Sub NewFolder()
         Dim folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(folder)
         Environment.CurrentDirectory = folder
-        Return folder
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Shows Form1 at the screen's top-left corner, clicks the named buttons in turn and closes it.
