@@ -392,8 +392,8 @@ static void text_layer(FILE *f, const Image *im, xmlNodePtr page)
 }
 
 /* one page for each image, the size of the image at its resolution, with the words of the page
- * node (or none) over it; title (or NULL) becomes /Title. Returns 0 when the file can't be written. */
-static int write_pdf(const char *name, Image **page_images, xmlNodePtr *pages, int n, const char *title, int quality)
+ * node (or none) over it; title (or NULL) becomes /Title */
+static void write_pdf(const char *name, Image **page_images, xmlNodePtr *pages, int n, const char *title, int quality)
 {
     char *path = local(name), *content;
     FILE *f = fopen(path, "wb"), *c;
@@ -405,7 +405,7 @@ static int write_pdf(const char *name, Image **page_images, xmlNodePtr *pages, i
     free(path);
     if (!f) {
         free(offsets);
-        return 0;
+        return;
     }
     fprintf(f, "%%PDF-1.4\n");
     offsets[1] = ftell(f);
@@ -457,7 +457,6 @@ static int write_pdf(const char *name, Image **page_images, xmlNodePtr *pages, i
     fprintf(f, "trailer\n<< /Size %d /Root 1 0 R /Info 4 0 R >>\nstartxref\n%zu\n%%%%EOF\n", objects + 1, length);
     fclose(f);
     free(offsets);
-    return 1;
 }
 
 void IO_SavePDFImage(int session, int handle, const char *name, int quality)
