@@ -49,6 +49,7 @@ Public Class Form1
             DC1 = CloseClipboard()
             MsgBox("Image copied to clipboard !")
         Else
+            IO_FreeImage(IOSession, TIFH)
             MsgBox("Could not open clipboard")
         End If
 
