@@ -15,7 +15,7 @@ Public Class Form1
     Dim ScanCallback As New ScannerCallback(AddressOf MyCallback)
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim TIFH, BHnd, DC1 As Long
+        Dim TIFH, BHnd As Long
         Dim PictBoxH1, PictBoxH2, hWndForm As Integer
 
         Dim G1 As Graphics = PictureBox1.CreateGraphics, G2 As Graphics = PictureBox2.CreateGraphics
@@ -44,9 +44,9 @@ Public Class Form1
         ' SetClipboardData, and CloseClipboard releases it to other programs.
         If OpenClipboard(hWndForm) <> 0 Then
 
-            DC1 = EmptyClipboard()
-            DC1 = SetClipboardData(vbCFDIB, TIFH)
-            DC1 = CloseClipboard()
+            EmptyClipboard()
+            SetClipboardData(vbCFDIB, TIFH)
+            CloseClipboard()
             MsgBox("Image copied to clipboard !")
         Else
             IO_FreeImage(IOSession, TIFH)
@@ -73,15 +73,14 @@ Public Class Form1
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ' acquire using UI and defaults
-        Dim retval, hWndForm As Integer
-        Dim Text1 As New System.Text.StringBuilder(65536)
+        Dim hWndForm As Integer
 
         ' in .NET the WINAPI handle has to be passed as integer (4 bytes) and not System.IntPtr
         hWndForm = Me.Handle.ToInt32()
         ' Register the callback before scanning, because IO_ScanImage hands each page to
         ' MyCallback.
         IO_SetScannerCallback(IOSession, ScanCallback)
-        retval = IO_ScanImage(IOSession, hWndForm) ' displays ScannerUI and saves each image with calls to MyCallback
+        IO_ScanImage(IOSession, hWndForm) ' displays ScannerUI and saves each image with calls to MyCallback
 
         MsgBox("Scanned ")
 
