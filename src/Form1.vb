@@ -115,13 +115,13 @@ Public Class Form1
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        IO_MakeSearchablePDF(IOSession, ".\\test.tif", ".\\test.xml", ".\\test.pdf", "Test")
+        IO_MakeSearchablePDF(IOSession, ".\test.tif", ".\test.xml", ".\test.pdf", "Test")
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         ' This is the same callback, so TSP-driven pages continue the scanN.pdf numbering.
         IO_SetScannerCallback(IOSession, ScanCallback)
-        IO_ScanImageTSPFile(IOSession, ".\\test.tsp")
+        IO_ScanImageTSPFile(IOSession, ".\test.tsp")
         MsgBox("Images scanned as files .\scanXX.pdf")
     End Sub
 End Class
