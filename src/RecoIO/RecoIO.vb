@@ -226,7 +226,7 @@ Public Class RecoIO
     End Function
 
     <DllImport("recoio.dll", EntryPoint:="IO_ScanImageAsyncTSPRaw", CharSet:=CharSet.Ansi)> _
-    Public Shared Function IO_ScanImageAsyncTSPRaw(ByVal Session As Integer, ByVal TSPRow As String) As Integer
+    Public Shared Function IO_ScanImageAsyncTSPRaw(ByVal Session As Integer, ByVal TSPRaw As String) As Integer
     End Function
 
     ''' <summary>
